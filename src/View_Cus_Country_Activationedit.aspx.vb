@@ -2,7 +2,7 @@ Imports System.Collections.Specialized
 Imports System.Data.Common
 Imports System.Data.SqlClient
 
-Partial Class View_Cus_Country_Activationedit
+Partial Public Class View_Cus_Country_Activationedit
     Inherits AspNetMaker9_Travel_System_Centralized
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)

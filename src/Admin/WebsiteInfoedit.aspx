@@ -1,4 +1,4 @@
-<%@ Page ClassName="WebsiteInfoedit" Language="vb" AutoEventWireup="false" CodeFile="WebsiteInfoedit.aspx.vb" Inherits="WebsiteInfoedit" ValidateRequest="false" CodePage="65001" MasterPageFile="masterpage.master" %>
+<%@ Page ClassName="WebsiteInfoedit" Language="vb" AutoEventWireup="true" CodeFile="WebsiteInfoedit.aspx.vb" Inherits="WebsiteInfoedit" ValidateRequest="false" CodePage="65001" MasterPageFile="masterpage.master" %>
 <asp:Content ID="Content" ContentPlaceHolderID="Content" runat="server">
 <script type="text/javascript"> 
 <!--
@@ -180,12 +180,12 @@ WebsiteInfo_edit.DatePattern = function(ctrlname) {
 </span><%= WebsiteInfo.Map.CustomMsg %></td>
 	</tr>
 <% End If %>
-<% If WebsiteInfo.FacebookAlrafen.Visible Then %>
-	<tr id="r_FacebookAlrafen"<%= WebsiteInfo.RowAttributes %>>
-		<td class="ewTableHeader"><%= WebsiteInfo.FacebookAlrafen.FldCaption %></td>
-		<td<%= WebsiteInfo.FacebookAlrafen.CellAttributes %>><span id="el_FacebookAlrafen">
-<textarea name="x_FacebookAlrafen" id="x_FacebookAlrafen" cols="35" rows="4"<%= WebsiteInfo.FacebookAlrafen.EditAttributes %>><%= WebsiteInfo.FacebookAlrafen.EditValue %></textarea>
-</span><%= WebsiteInfo.FacebookAlrafen.CustomMsg %></td>
+<% If WebsiteInfo.FacebookBlugen.Visible Then %>
+	<tr id="r_FacebookBlugen"<%= WebsiteInfo.RowAttributes %>>
+		<td class="ewTableHeader"><%= WebsiteInfo.FacebookBlugen.FldCaption %></td>
+		<td<%= WebsiteInfo.FacebookBlugen.CellAttributes %>><span id="el_FacebookBlugen">
+<textarea name="x_FacebookBlugen" id="x_FacebookBlugen" cols="35" rows="4"<%= WebsiteInfo.FacebookBlugen.EditAttributes %>><%= WebsiteInfo.FacebookBlugen.EditValue %></textarea>
+</span><%= WebsiteInfo.FacebookBlugen.CustomMsg %></td>
 	</tr>
 <% End If %>
 </table>
