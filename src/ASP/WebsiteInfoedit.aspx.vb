@@ -1,14 +1,11 @@
 Imports AspNetMaker9_Travel_System_Centralized
-Imports System.Runtime.CompilerServices
-Imports System.Web
-Imports System.Web.UI
 
 Namespace ASP
 ''' <summary>
 ''' Page that renders the edit form for the website information row inside the master page's
 ''' "Content" region. Data and field state come from the inherited page and its table objects.
 ''' </summary>
-<CompilerGlobalScope>
+<System.Runtime.CompilerServices.CompilerGlobalScope>
 Public Class WebsiteInfoedit
     Inherits Global.WebsiteInfoedit
 

@@ -1,5 +1,3 @@
-Imports AspNetMaker9_Travel_System_Centralized
-
 Namespace ASP
 ''' <summary>
 ''' Page that renders the login form inside the master page's "Content" region.

@@ -1,7 +1,9 @@
 ' Base class of every page of the back office: the table objects, the work fields of the page
-' classes, the per-request objects and the shared ew_* functions.
+' classes, the per-request objects and the shared ew_* functions. Every page keeps its state in the
+' session.
 Public Class AspNetMaker9_Travel_System_Centralized
     Inherits System.Web.UI.Page
+    Implements System.Web.SessionState.IRequiresSessionState
 
     ' Table objects
     Public WebsiteInfo As cWebsiteInfo
@@ -135,7 +137,7 @@ Public Class AspNetMaker9_Travel_System_Centralized
     End Sub
 
     Public Shared Function ew_Get(ByVal name As String) As String
-        Return Convert.ToString(HttpContext.Current.Request.QueryString(name))
+        Return If(HttpContext.Current.Request.QueryString(name), "")
     End Function
 
     ' No caching of the pages

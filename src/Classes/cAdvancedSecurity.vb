@@ -194,7 +194,7 @@ Public Class cFormObj
     End Function
 
     Public Function GetValue(ByVal name As String) As String
-        Return Convert.ToString(HttpContext.Current.Request.Form(FieldName(name)))
+        Return If(HttpContext.Current.Request.Form(FieldName(name)), "")
     End Function
 
     Public Function HasValue(ByVal name As String) As Boolean
