@@ -1,12 +1,4 @@
 ' Stands in for SQL Server on this machine (for the back office's tests and start): a TDS 7.4 server that hands each statement to SQLite.
-Imports System.Globalization
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Text.RegularExpressions
-Imports System.Threading
-Imports Mono.Data.Sqlite
 
 ' Usage: SqlServer.exe PORT file1.sql file2.sql ...
 ' Runs the .sql files in order, then serves TDS on 127.0.0.1:PORT, one thread a connection,

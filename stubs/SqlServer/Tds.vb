@@ -1,8 +1,4 @@
 ' TDS encoding for the stand-in: tokens written, request values read, result columns typed.
-Imports System.Globalization
-Imports System.IO
-Imports System.Text
-Imports Mono.Data.Sqlite
 
 Class TdsWriter
     Public Const DoneMore = 1, DoneError = 2, DoneCount = &H10, DoneAttn = &H20
