@@ -74,7 +74,7 @@ EOF
     # The first request waits for Mono to start the application.
     local i code
     for i in $(seq 120); do
-        code=$(curl -s -o /dev/null -m 60 -w '%{http_code}' http://127.0.0.1:8080/Admin/login.aspx)
+        code=$(curl -s -o /dev/null -m 60 -w '%{http_code}' http://127.0.0.1:8080/Admin/login.aspx) || code=000
         case $code in 000|502|503|504) sleep 1 ;; *) return 0 ;; esac
     done
     echo "the site did not answer; see $RUN/fastcgi.log" >&2
