@@ -88,8 +88,6 @@ Module SqlServer
     Function ForSqlite(v As Object) As Object
         If TypeOf v Is DateTime Then Return CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture)
         If TypeOf v Is Boolean Then Return If(CBool(v), 1L, 0L)
-        If TypeOf v Is Decimal Then Return CDbl(v)
-        If TypeOf v Is Guid Then Return v.ToString()
         Return v
     End Function
 
@@ -163,10 +161,6 @@ Class Session
                 r.SkipHeaders()
                 Return Execute(r.Chars(r.Left \ 2), Enumerable.Empty(Of KeyValuePair(Of String, Object)), False)
             Case 3 : Return Rpc(r)
-            Case 6
-                Dim t As New TdsWriter
-                t.Done(&HFD, TdsWriter.DoneAttn, 0, 0)
-                Return t.ToArray()
         End Select
         Return Failure("request type " & type & " is not served")
     End Function
@@ -208,11 +202,11 @@ Class Session
         Return t.ToArray()
     End Function
 
-    ' sp_executesql: @stmt, @params, then the named values.
+    ' sp_executesql, called by its id (10): @stmt, @params, then the named values.
     Function Rpc(r As TdsReader) As Byte()
         r.SkipHeaders()
-        Dim nameLength = r.U16()
-        Dim proc = If(nameLength = &HFFFF, r.U16().ToString(), r.Chars(nameLength))
+        If r.U16() <> &HFFFF Then Return Failure("a procedure called by name is not served")
+        Dim proc = r.U16()
         r.U16()
         Dim values As New List(Of KeyValuePair(Of String, Object))
         While r.Left > 0
@@ -220,7 +214,7 @@ Class Session
             r.U8()
             values.Add(New KeyValuePair(Of String, Object)(name, r.Value()))
         End While
-        If proc <> "10" AndAlso Not proc.EndsWith("sp_executesql", StringComparison.OrdinalIgnoreCase) Then
+        If proc <> 10 Then
             Return Failure("procedure " & proc & " is not served")
         End If
         Return Execute(CStr(values(0).Value), values.Skip(2), True)

@@ -1,7 +1,7 @@
 ' TDS encoding for the stand-in: tokens written, request values read, result columns typed.
 
 Class TdsWriter
-    Public Const DoneMore = 1, DoneError = 2, DoneCount = &H10, DoneAttn = &H20
+    Public Const DoneMore = 1, DoneError = 2, DoneCount = &H10
     ReadOnly Buf As New MemoryStream
     Dim LastDone As Long = -1
 
@@ -113,19 +113,17 @@ Class TdsWriter
     End Function
 End Class
 
-' A result column: INTN, BITN, FLTN, DATETIMN, DECIMALN or NVARCHAR.
+' A result column: INTN, BITN, DATETIMN or NVARCHAR.
 Class Column
     Shared ReadOnly Collation As Byte() = {9, 4, &HD0, 0, &H34}
-    Public Type As Byte, Size, Precision, Scale As Integer
+    Public Type As Byte, Size As Integer
 
-    Sub New(type As Byte, size As Integer, Optional precision As Integer = 0, Optional scale As Integer = 0)
+    Sub New(type As Byte, size As Integer)
         Me.Type = type
         Me.Size = size
-        Me.Precision = precision
-        Me.Scale = scale
     End Sub
 
-    ' From the declared type, e.g. "nvarchar(50)" or "decimal(18,2)"; Nothing when none is declared.
+    ' From the declared type, e.g. "nvarchar(50)"; Nothing when none is declared.
     Shared Function Declared(decl As String) As Column
         Dim d = If(decl, "").Trim().ToLowerInvariant()
         Dim paren = d.IndexOf("("c)
@@ -135,17 +133,8 @@ Class Column
         Select Case name
             Case "" : Return Nothing
             Case "int", "integer" : Return New Column(&H26, 4)
-            Case "bigint" : Return New Column(&H26, 8)
-            Case "smallint" : Return New Column(&H26, 2)
-            Case "tinyint" : Return New Column(&H26, 1)
             Case "bit", "boolean" : Return New Column(&H68, 1)
-            Case "float", "real", "double" : Return New Column(&H6D, 8)
-            Case "datetime", "datetime2", "smalldatetime", "date" : Return New Column(&H6F, 8)
-            Case "money" : Return New Column(&H6A, 17, 19, 4)
-            Case "smallmoney" : Return New Column(&H6A, 17, 10, 4)
-            Case "decimal", "numeric"
-                If nums.Length = 0 Then Return New Column(&H6A, 17, 18, 2)
-                Return New Column(&H6A, 17, nums(0), If(nums.Length > 1, nums(1), 0))
+            Case "datetime" : Return New Column(&H6F, 8)
         End Select
         Return New Column(&HE7, If(nums.Length > 0, Math.Min(nums(0) * 2, 8000), 8000))
     End Function
@@ -157,7 +146,6 @@ Class Column
             Dim big = rows.Any(Function(r) TypeOf r(i) Is Long AndAlso (CLng(r(i)) > Integer.MaxValue OrElse CLng(r(i)) < Integer.MinValue))
             Return New Column(&H26, If(big, 8, 4))
         End If
-        If TypeOf first Is Double Then Return New Column(&H6D, 8)
         If TypeOf first Is DateTime Then Return New Column(&H6F, 8)
         If TypeOf first Is Boolean Then Return New Column(&H68, 1)
         Return New Column(&HE7, 8000)
@@ -169,10 +157,6 @@ Class Column
             Case &HE7
                 t.U16(Size)
                 t.Bytes(Collation)
-            Case &H6A
-                t.U8(Size)
-                t.U8(Precision)
-                t.U8(Scale)
             Case Else
                 t.U8(Size)
         End Select
@@ -186,29 +170,15 @@ Class Column
         Select Case Type
             Case &H26
                 t.U8(Size)
-                Select Case Size
-                    Case 1 : t.U8(CByte(v))
-                    Case 2 : t.Bytes(BitConverter.GetBytes(CShort(v)))
-                    Case 4 : t.I32(CInt(v))
-                    Case Else : t.I64(CLng(v))
-                End Select
+                If Size = 4 Then t.I32(CInt(v)) Else t.I64(CLng(v))
             Case &H68
                 t.U8(1)
                 t.U8(If(CBool(v), 1, 0))
-            Case &H6D
-                t.U8(8)
-                t.Bytes(BitConverter.GetBytes(CDbl(v)))
             Case &H6F
                 Dim d = If(TypeOf v Is DateTime, CDate(v), DateTime.Parse(CStr(v), CultureInfo.InvariantCulture))
                 t.U8(8)
                 t.I32((d.Date - New DateTime(1900, 1, 1)).Days)
                 t.I32(CInt(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3)))
-            Case &H6A
-                Dim m = Decimal.Round(CDec(v), Scale)
-                Dim bits = Decimal.GetBits(Decimal.Truncate(Math.Abs(m) * CDec(10 ^ Scale)))
-                t.U8(17)
-                t.U8(If(m < 0, 0, 1))
-                t.I32(bits(0)) : t.I32(bits(1)) : t.I32(bits(2)) : t.I32(0)
             Case Else
                 Dim b = Encoding.Unicode.GetBytes(AsText(v))
                 t.U16(b.Length)
@@ -269,32 +239,15 @@ Class TdsReader
         Dim type = U8()
         Select Case type
             Case &H1F : Return DBNull.Value
-            Case &H30, &H32 : Return Decode(type, Take(1), 0)
-            Case &H34 : Return Decode(type, Take(2), 0)
-            Case &H38, &H3B, &H3A, &H7A : Return Decode(type, Take(4), 0)
-            Case &H7F, &H3E, &H3D, &H3C : Return Decode(type, Take(8), 0)
-            Case &H26, &H68, &H6D, &H6F, &H6E, &H24
+            Case &H26, &H68, &H6F
                 U8()
-                Return Decode(type, Take(U8()), 0)
-            Case &H6A, &H6C
-                U8() : U8()
-                Dim scale = U8()
-                Return Decode(type, Take(U8()), scale)
-            Case &H28 : Return Decode(type, Take(U8()), 0)
-            Case &H2A
-                Dim scale = U8()
-                Return Decode(type, Take(U8()), scale)
-            Case &HA7, &HAF, &HE7, &HEF, &HA5, &HAD
+                Return Decode(type, Take(U8()))
+            Case &HE7
                 Dim max = U16()
-                If type <> &HA5 AndAlso type <> &HAD Then Take(5)
-                If max = &HFFFF Then Return Decode(type, Plp(), 0)
+                Take(5)
+                If max = &HFFFF Then Return Decode(type, Plp())
                 Dim n = U16()
-                Return Decode(type, If(n = &HFFFF, Nothing, Take(n)), 0)
-            Case &H23, &H63, &H22
-                I32()
-                If type <> &H22 Then Take(5)
-                Dim n = I32()
-                Return Decode(type, If(n = -1, Nothing, Take(n)), 0)
+                Return Decode(type, If(n = &HFFFF, Nothing, Take(n)))
         End Select
         Throw New NotSupportedException("parameter type 0x" & type.ToString("X2") & " is not served")
     End Function
@@ -310,48 +263,14 @@ Class TdsReader
         Loop
     End Function
 
-    Shared Function Decode(type As Integer, b As Byte(), scale As Integer) As Object
+    Shared Function Decode(type As Integer, b As Byte()) As Object
         If b Is Nothing Then Return DBNull.Value
-        Select Case type
-            Case &HE7, &HEF, &H63 : Return Encoding.Unicode.GetString(b)
-            Case &HA7, &HAF, &H23 : Return Encoding.GetEncoding(1252).GetString(b)
-            Case &HA5, &HAD, &H22 : Return b
-        End Select
+        If type = &HE7 Then Return Encoding.Unicode.GetString(b)
         If b.Length = 0 Then Return DBNull.Value
         Select Case type
-            Case &H30, &H32, &H34, &H38, &H7F, &H26, &H68
-                Dim v As Long
-                Select Case b.Length
-                    Case 1 : v = b(0)
-                    Case 2 : v = BitConverter.ToInt16(b, 0)
-                    Case 4 : v = BitConverter.ToInt32(b, 0)
-                    Case Else : v = BitConverter.ToInt64(b, 0)
-                End Select
-                If type = &H32 OrElse type = &H68 Then Return v <> 0
-                Return v
-            Case &H3B, &H3E, &H6D
-                If b.Length = 4 Then Return CDbl(BitConverter.ToSingle(b, 0))
-                Return BitConverter.ToDouble(b, 0)
-            Case &H3A, &H3D, &H6F
-                If b.Length = 4 Then Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(b, 0)).AddMinutes(BitConverter.ToUInt16(b, 2))
-                Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(b, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(b, 4) / 0.3))
-            Case &H3C, &H7A, &H6E
-                If b.Length = 4 Then Return BitConverter.ToInt32(b, 0) / 10000D
-                Return ((CLng(BitConverter.ToInt32(b, 0)) << 32) Or BitConverter.ToUInt32(b, 4)) / 10000D
-            Case &H6A, &H6C
-                Dim m(11) As Byte
-                Array.Copy(b, 1, m, 0, Math.Min(12, b.Length - 1))
-                Return New Decimal(BitConverter.ToInt32(m, 0), BitConverter.ToInt32(m, 4), BitConverter.ToInt32(m, 8), b(0) = 0, CByte(scale))
-            Case &H24 : Return New Guid(b)
-            Case &H28, &H2A
-                Dim n = b.Length
-                Dim d = New DateTime(1, 1, 1).AddDays(b(n - 3) Or (CInt(b(n - 2)) << 8) Or (CInt(b(n - 1)) << 16))
-                Dim units As Long = 0
-                For i = n - 4 To 0 Step -1
-                    units = (units << 8) Or b(i)
-                Next
-                Return d.AddTicks(units * CLng(10 ^ (7 - scale)))
+            Case &H26 : If b.Length = 4 Then Return CLng(BitConverter.ToInt32(b, 0)) Else Return BitConverter.ToInt64(b, 0)
+            Case &H68 : Return b(0) <> 0
         End Select
-        Throw New NotSupportedException("parameter type 0x" & type.ToString("X2") & " is not served")
+        Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(b, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(b, 4) / 0.3))
     End Function
 End Class
