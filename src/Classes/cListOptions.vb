@@ -11,7 +11,10 @@ Public Class cListOptions
     End Function
 
     Public Function GetItem(ByVal name As String) As cListOption
-        Return Items.Find(Function(item) item.Name = name)
+        For Each item As cListOption In Items
+            If item.Name = name Then Return item
+        Next
+        Return Nothing
     End Function
 
     ' Writes the visible items of the part ("header" or "body") on the side given (all without one)
