@@ -84,7 +84,7 @@ EOF
 # Stops what the functions above started.
 site_stop() {
     local p
-    for p in $PIDS; do kill "$p" 2>/dev/null; done
-    for p in $PIDS; do wait "$p" 2>/dev/null; done
+    for p in $PIDS; do kill "$p" 2>/dev/null || true; done
+    for p in $PIDS; do wait "$p" 2>/dev/null || true; done
     PIDS=""
 }
