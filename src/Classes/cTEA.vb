@@ -18,7 +18,7 @@ Public Class cTEA
             Dim v1 As UInteger = ReadWord(bytes, offset + 4)
             Dim sum As UInteger = 0
             For round As Integer = 1 To 32
-                sum = CUInt((CULng(sum) + Delta) And &HFFFFFFFFUL)
+                sum = Add(sum, Delta)
                 v0 = Add(v0, Add(v1 << 4, k(0)) Xor Add(v1, sum) Xor Add(v1 >> 5, k(1)))
                 v1 = Add(v1, Add(v0 << 4, k(2)) Xor Add(v0, sum) Xor Add(v0 >> 5, k(3)))
             Next
