@@ -1,5 +1,3 @@
-Imports AspNetMaker9_Travel_System_Centralized
-
 Namespace ASP
 ''' <summary>
 ''' Page that renders the edit form for the website information row inside the master page's
