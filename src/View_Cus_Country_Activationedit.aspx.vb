@@ -688,7 +688,7 @@ Public Class cView_Cus_Country_Activation_edit
                 row = Conn.GetRow(rs)
 
                 ' IsActiveWebsite
-                View_Cus_Country_Activation.IsActiveWebsite.SetDbValue(rsnew, If(View_Cus_Country_Activation.IsActiveWebsite.CurrentValue <> "" AndAlso Not IsDBNull(View_Cus_Country_Activation.IsActiveWebsite.CurrentValue), True, False), DBNull.Value, View_Cus_Country_Activation.IsActiveWebsite.ReadOnly)
+                View_Cus_Country_Activation.IsActiveWebsite.SetDbValue(rsnew, ew_ConvertToBool(View_Cus_Country_Activation.IsActiveWebsite.CurrentValue), DBNull.Value, View_Cus_Country_Activation.IsActiveWebsite.ReadOnly)
 
                 ' UserID_Active
                 View_Cus_Country_Activation.UserID_Active.DbValue = CurrentUserID()

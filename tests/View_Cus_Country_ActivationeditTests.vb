@@ -19,6 +19,11 @@ Public Class View_Cus_Country_ActivationeditTests
         Assert.Contains("Update succeeded", page)
         Assert.DoesNotContain("checked=""checked""", page)
 
+        ' The No option posts "0"
+        b.Post("View_Cus_Country_Activationedit.aspx", "a_edit", "U", "x_CountryID", "3", "x_IsActiveWebsite", "0")
+        Assert.Equal(302, b.Status)
+        Assert.Equal(False, Browser.Scalar("SELECT [IsActiveWebsite] FROM [dbo].[Country] WHERE [CountryID] = 3"))
+
         b.Post("View_Cus_Country_Activationedit.aspx", "a_edit", "U", "x_CountryID", "3", "x_IsActiveWebsite", "1")
         Assert.Equal(302, b.Status)
         Assert.Contains("value=""1"" checked=""checked""", b.Get("View_Cus_Country_Activationedit.aspx?CountryID=3"))
