@@ -458,7 +458,8 @@ Public Class cView_Cus_Country_Activation_edit
                 LoadRowValues(dr) ' Load row values
                 LoadRow = True
             End If
-        Catch
+        Catch ex As Exception
+            FailureMessage = ex.Message
             LoadRow = False
         Finally
             ' The temporary reader is closed on every path.

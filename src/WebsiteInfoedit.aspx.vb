@@ -546,9 +546,9 @@ Partial Public Class WebsiteInfoedit
                     LoadRowValues(drow) ' Load row values
                     Return True
                 End If
-            Catch
-                ' Any error is reported the same as a missing row, so the caller shows NoRecord
-                ' for a failed query too.
+            Catch ex As Exception
+                ' A failed query reports its own error, ahead of the caller's NoRecord.
+                FailureMessage = ex.Message
                 Return False
             Finally
                 ' Closes the temporary reader on every path, including the early returns.
