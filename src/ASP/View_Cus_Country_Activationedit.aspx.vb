@@ -1,5 +1,4 @@
 Imports AspNetMaker9_Travel_System_Centralized
-Imports System.Data.OleDb
 Imports System.Runtime.CompilerServices
 Imports System.Web
 Imports System.Web.UI
@@ -28,14 +27,14 @@ Public Class View_Cus_Country_Activationedit
         ' pages reuse the cached values.
         If Not __initialized Then
             __stringResource = Me.ReadStringResource()
-            Dim a As String() = New String(5) {}
-            a(0) = "~/Admin/View_Cus_Country_Activationedit.aspx"
-            a(1) = "~/Admin/ewmenu.ascx"
-            a(2) = "~/Admin/ewmenu.ascx.vb"
-            a(3) = "~/Admin/masterpage.master"
-            a(4) = "~/Admin/masterpage.master.vb"
-            a(5) = "~/Admin/View_Cus_Country_Activationedit.aspx.vb"
-            __fileDependencies = Me.GetWrappedFileDependencies(a)
+            Dim dependencies(5) As String
+            dependencies(0) = "~/Admin/View_Cus_Country_Activationedit.aspx"
+            dependencies(1) = "~/Admin/ewmenu.ascx"
+            dependencies(2) = "~/Admin/ewmenu.ascx.vb"
+            dependencies(3) = "~/Admin/masterpage.master"
+            dependencies(4) = "~/Admin/masterpage.master.vb"
+            dependencies(5) = "~/Admin/View_Cus_Country_Activationedit.aspx.vb"
+            __fileDependencies = Me.GetWrappedFileDependencies(dependencies)
             __initialized = True
         End If
         ' ScriptTimeout is in seconds, so this value effectively removes the request time limit
@@ -144,8 +143,8 @@ Public Class View_Cus_Country_Activationedit
         __ctrl.MasterPageFile = "masterpage.master"
         Me.InitializeCulture()
         Me.AddContentTemplate("Content", New CompiledTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlContent)))
-        Dim a As IParserAccessor = __ctrl
-        a.AddParsedSubObject(New LiteralControl(vbCrLf))
+        Dim __parser As IParserAccessor = __ctrl
+        __parser.AddParsedSubObject(New LiteralControl(vbCrLf))
     End Sub
 
     <DebuggerNonUserCode>

@@ -19,14 +19,14 @@ Public Class WebsiteInfoedit
         Me.AppRelativeVirtualPath = "~/Admin/WebsiteInfoedit.aspx"
         ' Only the first construction builds the dependency list; later pages reuse it.
         If Not __initialized Then
-            Dim a As String() = New String(5) {}
-            a(0) = "~/Admin/WebsiteInfoedit.aspx"
-            a(1) = "~/Admin/ewmenu.ascx"
-            a(2) = "~/Admin/ewmenu.ascx.vb"
-            a(3) = "~/Admin/masterpage.master"
-            a(4) = "~/Admin/masterpage.master.vb"
-            a(5) = "~/Admin/WebsiteInfoedit.aspx.vb"
-            __fileDependencies = Me.GetWrappedFileDependencies(a)
+            Dim dependencies(5) As String
+            dependencies(0) = "~/Admin/WebsiteInfoedit.aspx"
+            dependencies(1) = "~/Admin/ewmenu.ascx"
+            dependencies(2) = "~/Admin/ewmenu.ascx.vb"
+            dependencies(3) = "~/Admin/masterpage.master"
+            dependencies(4) = "~/Admin/masterpage.master.vb"
+            dependencies(5) = "~/Admin/WebsiteInfoedit.aspx.vb"
+            __fileDependencies = Me.GetWrappedFileDependencies(dependencies)
             __initialized = True
         End If
         ' ScriptTimeout is in seconds, so this value effectively removes the request time limit
@@ -393,8 +393,8 @@ Public Class WebsiteInfoedit
         __ctrl.MasterPageFile = "masterpage.master"
         Me.InitializeCulture()
         Me.AddContentTemplate("Content", New CompiledTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlContent)))
-        Dim a As IParserAccessor = __ctrl
-        a.AddParsedSubObject(New LiteralControl(vbCrLf))
+        Dim __parser As IParserAccessor = __ctrl
+        __parser.AddParsedSubObject(New LiteralControl(vbCrLf))
     End Sub
 
     <DebuggerNonUserCode>
