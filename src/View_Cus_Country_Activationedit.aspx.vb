@@ -51,7 +51,7 @@ Public Class cView_Cus_Country_Activation_edit
     ' Message
     Public Property Message() As String
         Get
-            Return CStr(ew_Session("Travel_System_Centralized_Message"))
+            Return ew_Session("Travel_System_Centralized_Message")
         End Get
         Set(ByVal v As String)
             ' The new text is merged by ew_AddMessage with the text already in Session, and the
@@ -66,7 +66,7 @@ Public Class cView_Cus_Country_Activation_edit
     ' Failure Message
     Public Property FailureMessage() As String
         Get
-            Return CStr(ew_Session("Travel_System_Centralized_Failure_Message"))
+            Return ew_Session("Travel_System_Centralized_Failure_Message")
         End Get
         Set(ByVal v As String)
             Dim msg As String = System.Convert.ToString(ew_Session("Travel_System_Centralized_Failure_Message"))
@@ -78,7 +78,7 @@ Public Class cView_Cus_Country_Activation_edit
     ' Success Message
     Public Property SuccessMessage() As String
         Get
-            Return CStr(ew_Session("Travel_System_Centralized_Success_Message"))
+            Return ew_Session("Travel_System_Centralized_Success_Message")
         End Get
         Set(ByVal v As String)
             Dim msg As String = System.Convert.ToString(ew_Session("Travel_System_Centralized_Success_Message"))
@@ -103,7 +103,7 @@ Public Class cView_Cus_Country_Activation_edit
         End If
 
         ' Get success message
-        sSuccessMessage = SuccessMessage()
+        sSuccessMessage = SuccessMessage
         Message_Showing(sSuccessMessage, "success")
         If ew_NotEmpty(sSuccessMessage) Then ' Message in Session, display
             ew_Write("<p class=""ewSuccessMessage"">" & sSuccessMessage & "</p>")
@@ -338,7 +338,6 @@ Public Class cView_Cus_Country_Activation_edit
         End If
 
         ' Process form if post back
-        Dim sReturnUrl As String
         ' A posted a_edit marks a postback. Its value becomes the action code, and "U" performs
         ' the update.
         If ObjForm.GetValue("a_edit") <> "" Then
@@ -378,9 +377,7 @@ Public Class cView_Cus_Country_Activation_edit
                 If EditRow() Then ' Update record based on key
                     ' Set before the redirect; the list page reads it from Session.
                     SuccessMessage = Language.Phrase("UpdateSuccess") ' Update success
-                    ' Read before Page_Terminate, which disposes the table object.
-                    sReturnUrl = View_Cus_Country_Activation.ReturnUrl
-                    Page_Terminate(sReturnUrl) ' Return to caller
+                    Page_Terminate(View_Cus_Country_Activation.ReturnUrl) ' Return to caller
                 Else
                     View_Cus_Country_Activation.EventCancelled = True ' Event cancelled
                     RestoreFormValues() ' Restore form values if update failed
@@ -654,14 +651,13 @@ Public Class cView_Cus_Country_Activation_edit
     ' Update record based on key values
     '
     Public Function EditRow() As Boolean
-        Dim rsold As SqlDataReader, rsnew As OrderedDictionary
+        Dim rsnew As OrderedDictionary
         Dim row As OrderedDictionary = Nothing
 
         ' Call Row Updating event
         Dim bUpdateRow As Boolean = True
         Dim bEditRow As Boolean = False
 
-        rsold = Nothing
         rsnew = New OrderedDictionary
 
         ' Load old rows for notification purpose (single update)
