@@ -383,13 +383,13 @@ Partial Public Class WebsiteInfoedit
         ' Get upload files
         Sub GetUploadFiles()
             Dim confirmPage As Boolean
-            Dim sIndex As Integer
-            sIndex = objForm.Index
+            Dim index As Integer
+            index = objForm.Index
             ' a_confirm is always read at index 0. The caller's index is put back afterwards so
             ' Logo.Upload.Index below gets it.
             objForm.Index = 0
             confirmPage = ew_NotEmpty(objForm.GetValue("a_confirm"))
-            objForm.Index = sIndex
+            objForm.Index = index
 
             ' Get upload files
             WebsiteInfo.Logo.Upload.Index = objForm.Index
